@@ -809,6 +809,34 @@ Module MAPIHelper
     End Function
 
     ''' <summary>
+    ''' Sets nCurrentYear to the year of dtDate, and the dates of that year on which standard and
+    ''' daylight time begin, from the time-zone blob. A zone without transitions (month 0) counts
+    ''' as standard time all year.
+    ''' </summary>
+    Sub SetDaylightSavingInfo(ByRef riRecurrenceInfo As RecurrenceInfoStruct, ByVal dtDate As Date)
+        With riRecurrenceInfo
+            .nCurrentYear = dtDate.Year
+            If .tzTimeZone.stStandardDate.wMonth = 0 Or .tzTimeZone.stDaylightDate.wMonth = 0 Then
+                .dtStandardDate = Date.MinValue
+                .dtDaylightDate = Date.MaxValue
+            Else
+                .dtStandardDate = TransitionDate(.tzTimeZone.stStandardDate, .nCurrentYear)
+                .dtDaylightDate = TransitionDate(.tzTimeZone.stDaylightDate, .nCurrentYear)
+            End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The wDay-th wDayOfWeek (wDay 5: the last one) of wMonth in nYear, at wHour:wMinute.
+    ''' </summary>
+    Function TransitionDate(ByVal stDate As SystemTime, ByVal nYear As Integer) As Date
+        Dim dtFirst As New Date(nYear, stDate.wMonth, 1, stDate.wHour, stDate.wMinute, 0)
+        Dim dtTransition As Date = dtFirst.AddDays((stDate.wDayOfWeek - dtFirst.DayOfWeek + 7) Mod 7 + (stDate.wDay - 1) * 7)
+        If dtTransition.Month <> stDate.wMonth Then dtTransition = dtTransition.AddDays(-7)
+        Return dtTransition
+    End Function
+
+    ''' <summary>
     ''' riRecurrenceInfo is a structure passed ByVal, so nothing changed on it here, including by
     ''' SetDaylightSavingInfo, reaches the caller's loop. The calling loop advances its own copy.
     ''' aRows is ByRef and grows by one element for each accepted occurrence.

@@ -5,12 +5,6 @@ Imports System.Runtime.InteropServices.Marshal
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private Const PT_ERROR As Integer = &HA
-    Private Const PT_BOOLEAN As Integer = &HB
-    Private Const PT_OBJECT As Integer = &HD
-    Private Const PT_STRING8 As Integer = &H1E
-    Private Const PT_BINARY As Integer = &H102
-
     Private Sub RestoreUnselectedSortKeys(ByVal sUnselectedSortKeys As String)
         Dim i As Integer
         Dim aUnselectedSortKeys() As String
@@ -180,6 +174,8 @@ Partial Public Class frmMain
         lblCustomField.Text = rm.GetString("is mapped to") + rm.GetString(":")
         gbTrimName.Text = rm.GetString("Trim name")
         lblCharacters.Text = rm.GetString("characters")
+        tt.SetToolTip(pbCustomFields, rm.GetString("Custom fields tip"))
+        tt.SetToolTip(pbTrimName, rm.GetString("Trim name tip"))
 
         gbPeriod.Text = rm.GetString("Period")
         rbToday.Text = rm.GetString("Today")
@@ -232,6 +228,7 @@ Partial Public Class frmMain
 
         alCalendars = New ArrayList
         alAppointments = New ArrayList
+        tt = New ToolTip
 
         iniFile = New IniReader(Application.StartupPath & "\RaldaBex.ini")
 
@@ -418,11 +415,11 @@ Partial Public Class frmMain
         End Select
         dtpFrom.Text = iniFile.ReadString("Period", "From")
         dtpTo.Text = iniFile.ReadString("Period", "To")
+        ' Today, Tomorrow and This week show their range for the day the program starts on.
+        rbPeriod_CheckedChanged(Nothing, Nothing)
 
         nudWorkingHoursFrom.Value = iniFile.ReadInteger("WorkingHours", "From")
         nudWorkingHoursTo.Value = iniFile.ReadInteger("WorkingHours", "To")
-
-        tt = New ToolTip
 
     End Sub
 
