@@ -39,7 +39,7 @@ Partial Public Class frmMain
         If Not BuildReport() Then Exit Sub
         ' 16 is olFolderDrafts. The message is shown for the user to address and send.
         Dim rdoMail As Object = rdoSession.GetDefaultFolder(16).Items.Add
-        rdoMail.Subject = rm.GetString(IIf(rbOutOfOfficeReport.Checked, "Out of Office report for calendars", "Standard report for calendars")) & rm.GetString(":") & " " & String.Join(", ", alCalendars.ToArray)
+        rdoMail.Subject = rm.GetString(IIf(rbOutOfOfficeReport.Checked, "Out of Office report for calendar", "Standard report for calendar") & IIf(alCalendars.Count = 1, "", "s")) & rm.GetString(":") & " " & String.Join(", ", alCalendars.ToArray)
         rdoMail.Attachments.Add(ReportFileName())
         rdoMail.Save()
         rdoMail.Display()
