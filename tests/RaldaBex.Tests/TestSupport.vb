@@ -55,6 +55,8 @@ Public Module TestSupport
         Environment.SetEnvironmentVariable("EXCEL_PRINTER", PrinterFile)
         If bFirstRun Then File.Delete(IniPath)
         Messages.Clear()
+        ' A language chosen in an earlier test stays on the thread.
+        Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.InvariantCulture
         PickerAnswer = Nothing
         If tmrAnswer Is Nothing Then
             tmrAnswer = New Timer With {.Interval = 50}
