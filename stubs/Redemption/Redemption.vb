@@ -110,15 +110,15 @@ Namespace Redemption
         ''' All-day, busy status and recurring are set on every appointment, as Outlook does.
         ''' </summary>
         Public Function Value(ByVal xAppointment As XElement, ByVal name As String) As Object
-            Dim sBody As XElement
+            Dim xBody As XElement
             Select Case name
                 Case "Subject" : Return Attribute(xAppointment, "subject", Nothing)
                 Case "Start" : Return UtcDate(Attribute(xAppointment, "start", Nothing))
                 Case "End" : Return UtcDate(Attribute(xAppointment, "end", Nothing))
                 Case "EntryID" : Return EntryID(xAppointment)
                 Case "Body"
-                    sBody = xAppointment.Element("body")
-                    Return If(sBody Is Nothing, Nothing, sBody.Value)
+                    xBody = xAppointment.Element("body")
+                    Return If(xBody Is Nothing, Nothing, xBody.Value)
                 Case "Location", NamedPropertyKey(PSETID_Appointment, &H8208) : Return Attribute(xAppointment, "location", Nothing)
                 Case "BusyStatus", NamedPropertyKey(PSETID_Appointment, &H8205) : Return CInt(Attribute(xAppointment, "busy", "2"))
                 Case "AllDayEvent", NamedPropertyKey(PSETID_Appointment, &H8215) : Return CBool(Attribute(xAppointment, "allDay", "false"))
