@@ -148,11 +148,11 @@ Module MAPIHelper
     End Enum
     <StructLayout(LayoutKind.Explicit)> Structure PatternTypeSpecificStruct
         ''' <summary>
-        ''' WeekRecurrencePattern and MonthNthRecurrencePattern overlap at offset 0. Only the member
-        ''' that matches PatternType holds a meaningful value.
+        ''' WeekRecurrencePattern, MonthRecurrencePattern and MonthNthRecurrencePattern overlap at
+        ''' offset 0. Only the member that matches PatternType holds a meaningful value.
         ''' </summary>
         <FieldOffset(0)> Dim WeekRecurrencePattern As Integer
-        Dim MonthRecurrencePattern As Integer
+        <FieldOffset(0)> Dim MonthRecurrencePattern As Integer
         <FieldOffset(0)> Dim MonthNthRecurrencePattern As MonthNthRecurrencePatternStruct
     End Structure
 
@@ -419,13 +419,13 @@ Module MAPIHelper
         Public Sub GetBYTE(ByRef pByte As Byte)
             ' On a short buffer the target keeps its previous value and the cursor does not move,
             ' so every later read fails the same way.
-            If m_lpCur + 1 < m_lpEnd Then
+            If m_lpCur + 1 <= m_lpEnd Then
                 pByte = m_bArray(m_lpCur)
                 m_lpCur += 1
             End If
         End Sub
         Public Sub GetWORD(ByRef pWord As Short)
-            If m_lpCur + 2 < m_lpEnd Then
+            If m_lpCur + 2 <= m_lpEnd Then
                 ' The low byte comes first. A value with bit 15 set is mapped to a negative Short
                 ' by two's complement, for example 0xFFFE becomes -2.
                 Dim u_pWord As UShort = CUShort(m_bArray(m_lpCur) Or CUShort(m_bArray(m_lpCur + 1)) << 8)
@@ -438,7 +438,7 @@ Module MAPIHelper
             End If
         End Sub
         Public Sub GetDWORD(ByRef pDWord As Integer)
-            If m_lpCur + 4 < m_lpEnd Then
+            If m_lpCur + 4 <= m_lpEnd Then
                 Dim u_pDWord As UInteger = m_bArray(m_lpCur) Or CUInt(m_bArray(m_lpCur + 1)) << 8 Or CUInt(m_bArray(m_lpCur + 2)) << 16 Or CUInt(m_bArray(m_lpCur + 3)) << 24
                 ' Only bit 31 can match this mask because the upper 32 bits are zero. For example
                 ' 0xFFFFFFFF becomes -1 and 0x80000000 becomes -2147483648.
@@ -450,9 +450,9 @@ Module MAPIHelper
                 m_lpCur += 4
             End If
         End Sub
-        Public Sub GetLARGE_INTEGER(ByVal pLarge_Integer As Long)
-            If m_lpCur + 8 < m_lpEnd Then
-                pLarge_Integer = System.Runtime.InteropServices.Marshal.ReadInt64(New IntPtr(m_bArray(m_lpCur)))
+        Public Sub GetLARGE_INTEGER(ByRef pLarge_Integer As Long)
+            If m_lpCur + 8 <= m_lpEnd Then
+                pLarge_Integer = BitConverter.ToInt64(m_bArray, m_lpCur)
                 m_lpCur += 8
             End If
         End Sub
@@ -460,7 +460,7 @@ Module MAPIHelper
         ''' For a nonpositive count or a block that does not fit, ppBytes is left as it was.
         ''' </summary>
         Public Sub GetBYTES(ByVal cbBytes As Integer, ByRef ppBytes As Byte())
-            If cbBytes > 0 And m_lpCur + cbBytes < m_lpEnd Then
+            If cbBytes > 0 And m_lpCur + cbBytes <= m_lpEnd Then
                 ReDim ppBytes(cbBytes - 1)
                 For i As Integer = 0 To cbBytes - 1
                     ppBytes(i) = m_bArray(m_lpCur)
@@ -475,7 +475,7 @@ Module MAPIHelper
         ''' </summary>
         Public Sub GetStringA(ByVal cbChar As Integer, ByRef ppStr As String)
             ppStr = ""
-            If cbChar > 0 And m_lpCur + cbChar < m_lpEnd Then
+            If cbChar > 0 And m_lpCur + cbChar <= m_lpEnd Then
                 For cbChar = cbChar To 1 Step -1
                     ppStr = ppStr & Chr(m_bArray(m_lpCur))
                     m_lpCur += 1
@@ -487,7 +487,7 @@ Module MAPIHelper
         ''' </summary>
         Public Sub GetStringW(ByVal cbWChar As Integer, ByRef ppStr As String)
             ppStr = ""
-            If cbWChar > 0 And m_lpCur + cbWChar * 2 < m_lpEnd Then
+            If cbWChar > 0 And m_lpCur + cbWChar * 2 <= m_lpEnd Then
                 For cbWChar = cbWChar To 1 Step -1
                     ppStr = ppStr & ChrW(m_bArray(m_lpCur) Or CShort(m_bArray(m_lpCur + 1)) << 8)
                     m_lpCur += 2
@@ -782,9 +782,9 @@ Module MAPIHelper
         Dim i As Integer
         ReDim Preserve aExceptionalRecurrences(arpPattern.ExceptionCount - 1)
         For i = 0 To arpPattern.ExceptionCount - 1
-            ' Each entry is OriginalStartDate moved back by 480 minutes. This is the value
-            ' TryToAddANewRecurrenceRow compares against uRecurrenceDate.
-            aExceptionalRecurrences(i) = arpPattern.ExceptionInfo(i).OriginalStartDate - 8 * 60
+            ' Each entry is OriginalStartDate moved back by the series' start time, StartTimeOffset,
+            ' to the midnight that TryToAddANewRecurrenceRow compares against uRecurrenceDate.
+            aExceptionalRecurrences(i) = arpPattern.ExceptionInfo(i).OriginalStartDate - arpPattern.StartTimeOffset
         Next
     End Sub
 
@@ -982,7 +982,7 @@ Module MAPIHelper
 
 #Region "Weekly Recurrences"
     ''' <summary>
-    ''' Walks one day at a time. At each wrap to Sunday an extra Period - 1 weeks is skipped, so
+    ''' Walks one day at a time. At each wrap to FirstDOW an extra Period - 1 weeks is skipped, so
     ''' only selected days in every Period-th week are emitted.
     ''' </summary>
     Function AppointmentRecurrencePatternWeeklyRecurrencesToAppointmentRows(ByVal riRecurrenceInfo As RecurrenceInfoStruct) As Array()
@@ -1008,8 +1008,8 @@ Module MAPIHelper
                 riRecurrenceInfo.nOcurrences -= 1
             End If
             DayOffset = (DayOffset + 1) Mod _DaysOfWeek
-            ' Weeks wrap at Sunday here because FirstDOW is not read.
-            If DayOffset = 0 Then
+            ' Weeks wrap at the pattern's first day of the week.
+            If DayOffset = riRecurrenceInfo.arpPattern.RecurrencePattern.FirstDOW Then
                 riRecurrenceInfo.uAppointmentStartDate += DP
                 riRecurrenceInfo.uAppointmentEndDate += DP
                 riRecurrenceInfo.uRecurrenceDate += DP
@@ -1041,10 +1041,10 @@ Module MAPIHelper
                     TryToAddANewRecurrenceRow(riRecurrenceInfo, aRows)
                     riRecurrenceInfo.nOcurrences -= 1
                     d_u_days = dt16010101.AddMinutes(riRecurrenceInfo.uRecurrenceDate)
-                    ' AddMonths clamps to the length of the target month. For example, 31 January
-                    ' plus one month gives the last day of February, and later steps continue from
-                    ' that clamped day.
-                    d_v_days = d_u_days.AddMonths(DP)
+                    ' The stored day of the month, clamped to the length of the target month. For
+                    ' example, the 31st gives the last day of February, then 31 March.
+                    d_v_days = d_u_days.AddDays(-d_u_days.Day + 1).AddMonths(DP)
+                    d_v_days = d_v_days.AddDays(Math.Min(riRecurrenceInfo.arpPattern.RecurrencePattern.PatternTypeSpecific.MonthRecurrencePattern, Date.DaysInMonth(d_v_days.Year, d_v_days.Month)) - 1)
                     long_diff = DateDiff(DateInterval.Minute, d_u_days, d_v_days) 'Return value
                     riRecurrenceInfo.uAppointmentStartDate += long_diff
                     riRecurrenceInfo.uAppointmentEndDate += long_diff

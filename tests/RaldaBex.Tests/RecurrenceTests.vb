@@ -9,33 +9,33 @@ Public Class RecurrenceTests
 
     ''' <summary>
     ''' An AppointmentRecurrencePattern blob: frequency, pattern type, period, the pattern-specific
-    ''' DWORDs, the end type and count, the first and last day, and at most one modified occurrence.
+    ''' DWORDs, the end type and count, the first and last day, and the modified occurrences with
+    ''' their new starts and subjects.
     ''' </summary>
-    Private Shared Function RecurrenceBlob(ByVal iFrequency As Short, ByVal iPatternType As Short, ByVal iPeriod As Integer, ByVal iSpecific() As Integer, ByVal iEndType As Integer, ByVal iCount As Integer, ByVal dtFirst As Date, ByVal dtLast As Date, ByVal dtStart As Date, ByVal dtEnd As Date, Optional ByVal dtDeleted() As Date = Nothing, Optional ByVal dtModified As Date = Nothing, Optional ByVal dtNewStart As Date = Nothing, Optional ByVal sNewSubject As String = "") As Byte()
+    Private Shared Function RecurrenceBlob(ByVal iFrequency As Short, ByVal iPatternType As Short, ByVal iPeriod As Integer, ByVal iSpecific() As Integer, ByVal iEndType As Integer, ByVal iCount As Integer, ByVal dtFirst As Date, ByVal dtLast As Date, ByVal dtStart As Date, ByVal dtEnd As Date, Optional ByVal dtDeleted() As Date = Nothing, Optional ByVal dtModified() As Date = Nothing, Optional ByVal dtNewStart() As Date = Nothing, Optional ByVal sNewSubject() As String = Nothing) As Byte()
+        dtModified = If(dtModified, {})
         Using ms As New MemoryStream, w As New BinaryWriter(ms)
             w.Write(&H3004S) : w.Write(&H3004S) : w.Write(iFrequency) : w.Write(iPatternType) : w.Write(0S)
             w.Write(0) : w.Write(iPeriod) : w.Write(0)
             Array.ForEach(iSpecific, Sub(i) w.Write(i))
             w.Write(iEndType) : w.Write(iCount) : w.Write(1)
-            Dim dtAllDeleted As List(Of Date) = If(dtDeleted, {}).ToList
-            If dtModified <> Nothing Then dtAllDeleted.Add(dtModified)
+            Dim dtAllDeleted As List(Of Date) = If(dtDeleted, {}).Concat(dtModified).ToList
             w.Write(dtAllDeleted.Count) : dtAllDeleted.ForEach(Sub(d) w.Write(Minutes(d)))
-            w.Write(If(dtModified = Nothing, 0, 1))
-            If dtModified <> Nothing Then w.Write(Minutes(dtModified))
+            w.Write(dtModified.Length) : Array.ForEach(dtModified, Sub(d) w.Write(Minutes(d)))
             w.Write(Minutes(dtFirst)) : w.Write(Minutes(dtLast))
             w.Write(&H3006) : w.Write(&H3009) : w.Write(CInt(dtStart.TimeOfDay.TotalMinutes)) : w.Write(CInt(dtEnd.TimeOfDay.TotalMinutes))
-            w.Write(CShort(If(dtModified = Nothing, 0, 1)))
-            Dim iModified() As Integer = {Minutes(dtNewStart), Minutes(dtNewStart.Add(dtEnd - dtStart)), Minutes(dtModified.Add(dtStart.TimeOfDay))}
-            If dtModified <> Nothing Then
-                Array.ForEach(iModified, Sub(i) w.Write(i))
-                w.Write(1S) : w.Write(CShort(sNewSubject.Length + 1)) : w.Write(CShort(sNewSubject.Length)) : w.Write(Text.Encoding.ASCII.GetBytes(sNewSubject))
-            End If
+            w.Write(CShort(dtModified.Length))
+            Dim iModified()() As Integer = Enumerable.Range(0, dtModified.Length).Select(Function(i) New Integer() {Minutes(dtNewStart(i)), Minutes(dtNewStart(i).Add(dtEnd - dtStart)), Minutes(dtModified(i).Add(dtStart.TimeOfDay))}).ToArray
+            For m As Integer = 0 To dtModified.Length - 1
+                Array.ForEach(iModified(m), Sub(i) w.Write(i))
+                w.Write(1S) : w.Write(CShort(sNewSubject(m).Length + 1)) : w.Write(CShort(sNewSubject(m).Length)) : w.Write(Text.Encoding.ASCII.GetBytes(sNewSubject(m)))
+            Next
             w.Write(0)
-            If dtModified <> Nothing Then
+            For m As Integer = 0 To dtModified.Length - 1
                 w.Write(4) : w.Write(0) : w.Write(0)
-                Array.ForEach(iModified, Sub(i) w.Write(i))
-                w.Write(CShort(sNewSubject.Length)) : w.Write(Text.Encoding.Unicode.GetBytes(sNewSubject)) : w.Write(0)
-            End If
+                Array.ForEach(iModified(m), Sub(i) w.Write(i))
+                w.Write(CShort(sNewSubject(m).Length)) : w.Write(Text.Encoding.Unicode.GetBytes(sNewSubject(m))) : w.Write(0)
+            Next
             w.Write(0)
             Return ms.ToArray
         End Using
@@ -69,7 +69,9 @@ Public Class RecurrenceTests
     <Theory>
     <InlineData(&H200A, 0, 2880, "", "2026-11-01", "2026-11-23 2026-11-25 2026-11-27 2026-11-29")>
     <InlineData(&H200B, 1, 2, "20", "2026-11-10", "2026-11-24 2026-11-26")>
+    <InlineData(&H200B, 1, 2, "3", "2026-11-09", "2026-11-23 2026-11-29")>
     <InlineData(&H200C, 2, 1, "25", "2026-01-25", "2026-11-25")>
+    <InlineData(&H200C, 2, 1, "29", "2026-01-29", "2026-11-29")>
     <InlineData(&H200C, 3, 1, "4 4", "2026-01-27", "2026-11-24")>
     <InlineData(&H200C, 3, 1, "32 5", "2026-01-30", "2026-11-27")>
     <InlineData(&H200D, 2, 12, "25", "2025-11-25", "2026-11-25")>
@@ -83,8 +85,14 @@ Public Class RecurrenceTests
 
     <Fact>
     Public Sub EveryWeekdaySkipsDeletedOccurrencesAndTakesModifiedOnesFromTheirException()
-        Dim abBlob() As Byte = RecurrenceBlob(&H200AS, 1S, 1, {&H3E}, &H2023, 0, #11/2/2026#, #12/31/4500#, #11/2/2026 8:00:00 AM#, #11/2/2026 8:30:00 AM#, {#11/24/2026#}, #11/26/2026#, #11/26/2026 10:00:00 AM#, "[X] Moved")
+        Dim abBlob() As Byte = RecurrenceBlob(&H200AS, 1S, 1, {&H3E}, &H2023, 0, #11/2/2026#, #12/31/4500#, #11/2/2026 8:00:00 AM#, #11/2/2026 8:30:00 AM#, {#11/24/2026#}, {#11/26/2026#}, {#11/26/2026 10:00:00 AM#}, {"[X] Moved"})
         Assert.Equal({"2026-11-23 08:00", "2026-11-25 08:00", "2026-11-26 10:00 [X] Moved", "2026-11-27 08:00"}, Occurrences(abBlob, #11/2/2026 8:00:00 AM#, #11/2/2026 8:30:00 AM#, #11/23/2026#, #11/29/2026 11:59:00 PM#))
+    End Sub
+
+    <Fact>
+    Public Sub EachModifiedOccurrenceOfASeriesNotAtEightTakesItsOwnException()
+        Dim abBlob() As Byte = RecurrenceBlob(&H200AS, 1S, 1, {&H3E}, &H2023, 0, #11/2/2026#, #12/31/4500#, #11/2/2026 9:30:00 AM#, #11/2/2026 10:00:00 AM#, Nothing, {#11/24/2026#, #11/26/2026#}, {#11/24/2026 11:00:00 AM#, #11/26/2026 2:00:00 PM#}, {"[X] First", "[X] Second"})
+        Assert.Equal({"2026-11-24 11:00 [X] First", "2026-11-26 14:00 [X] Second"}, Occurrences(abBlob, #11/2/2026 9:30:00 AM#, #11/2/2026 10:00:00 AM#, #11/24/2026#, #11/26/2026 11:59:00 PM#).Where(Function(s) s.Contains("[X]")))
     End Sub
 
     <Fact>
