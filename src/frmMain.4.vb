@@ -18,6 +18,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' No session means the start failed before the settings were restored.
+        If rdoSession Is Nothing Then Exit Sub
 
         'Save current UI culture
         iniFile.DeleteSection("Culture")
@@ -201,10 +203,16 @@ Partial Public Class frmMain
             Dim rdoAppointment As Redemption.SafeAppointmentItem
 
             rdoAppointment = New Redemption.SafeAppointmentItemClass
-            ' This needs at least one subfolder holding at least one item. GetIDsfromNames is
-            ' called inside the Try in frmMain_Load, so anything thrown here lands in that Catch,
-            ' which clears the stored root folder and selection.
-            rdoAppointment.Item = rdoRootFolder.Folders.Item(1).Items.Item(1)
+            ' This needs at least one subfolder holding at least one item; the first such item
+            ' is used. GetIDsfromNames is called inside the Try in frmMain_Load, so anything
+            ' thrown here lands in that Catch, which clears the stored root folder and selection.
+            Dim rdoCalendar As Redemption.RDOFolder
+            For Each rdoCalendar In rdoRootFolder.Folders
+                If rdoCalendar.Items.Count > 0 Then
+                    rdoAppointment.Item = rdoCalendar.Items.Item(1)
+                    Exit For
+                End If
+            Next
 
             ' The low word of a MAPI property tag carries its type, so ORing a PT_ value (or 3
             ' where no constant is declared) into the resolved ID gives the tag used to read the
@@ -295,13 +303,15 @@ Partial Public Class frmMain
             End If
         End If
         If msg <> "" Then
-            ' Application.Exit returns to this method, so the remaining load steps still run after
-            ' the message.
+            ' Application.Exit returns to this method, so Load ends here; the released session is
+            ' cleared so that FormClosing neither uses it nor saves the settings never restored.
             MsgBox(msg & vbCrLf & rm.GetString("Please check your configuration before retrying."), MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, Application.ProductName & " " & Application.ProductVersion)
             RCO(rdoSession)
+            rdoSession = Nothing
             GC.Collect()
             GC.WaitForPendingFinalizers()
             Application.Exit()
+            Exit Sub
         End If
 
         ' An empty stored language marks a first run, when every setting is seeded with its

@@ -369,6 +369,12 @@ Namespace Redemption
             Return rdoFolder.xFolder.Elements("appointment").ToList
         End Function
 
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Appointments.Count
+            End Get
+        End Property
+
         ''' <summary>
         ''' The appointment at a 1-based index.
         ''' </summary>

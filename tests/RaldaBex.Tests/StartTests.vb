@@ -27,11 +27,34 @@ Public Class StartTests
     <Theory>
     <InlineData(Nothing, "Session logon failed.")>
     <InlineData("<store><mailbox /></store>", "Exchange public folders not found.")>
-    Public Sub ALogonOrStoreFailureShowsItsMessageAndEndsTheProgram(ByVal sStoreXml As String, ByVal sMessage As String)
-        Dim frm As RaldaBex.frmMain = StartForm(If(sStoreXml Is Nothing, "/nonexistent/store.xml", NewStore(sStoreXml)))
+    Public Sub ALogonOrStoreFailureShowsItsMessageAndEndsTheProgramKeepingTheSettings(ByVal sStoreXml As String, ByVal sMessage As String)
+        Dim frm As RaldaBex.frmMain = StartForm()
+        PickRoot(frm, "GroupCalendar")
+        frm.clbCalendars.SetItemChecked(0, True)
+        frm.nudWorkingHoursTo.Value = 18
+        frm.Close()
+        Dim sSettings As String = File.ReadAllText(IniPath)
+
+        frm = StartForm(If(sStoreXml Is Nothing, "/nonexistent/store.xml", NewStore(sStoreXml)), False)
         Application.DoEvents()
         Assert.StartsWith(sMessage, Messages.Single)
         Assert.True(frm.IsDisposed OrElse Not frm.Visible)
+        Assert.Equal(sSettings, File.ReadAllText(IniPath))
+    End Sub
+
+    <Fact>
+    Public Sub ARootWhoseFirstCalendarIsEmptyIsChosenAndReopened()
+        Dim sStore As String = NightStore()
+        Dim frm As RaldaBex.frmMain = StartForm(sStore)
+        PickRoot(frm, "GroupCalendar")
+        Assert.Equal({"Empty", "Night"}, frm.clbCalendars.Items.Cast(Of String))
+        frm.clbCalendars.SetItemChecked(1, True)
+        frm.Close()
+
+        frm = StartForm(sStore, False)
+        Assert.Equal("GroupCalendar", frm.lblCalendarsRootFolder.Text)
+        Assert.Equal("Night", CheckedItems(frm.clbCalendars))
+        frm.Close()
     End Sub
 
     <Fact>

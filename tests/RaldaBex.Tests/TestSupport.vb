@@ -43,6 +43,22 @@ Public Module TestSupport
     End Function
 
     ''' <summary>
+    ''' A store whose GroupCalendar has an empty first calendar, then one with entries over
+    ''' midnight (one from the day before 23 November 2026) and one with nothing between its
+    ''' bracket and its names.
+    ''' </summary>
+    Public Function NightStore() As String
+        Return NewStore(<store><publicFolders><folder name="IPM_SUBTREE"><folder name="GroupCalendar" class="IPM.Appointment">
+                            <folder name="Empty" class="IPM.Appointment"/>
+                            <folder name="Night" class="IPM.Appointment">
+                                <appointment subject="[N-Nina] Night shift" start="2026-11-23T22:00:00Z" end="2026-11-24T02:00:00Z"/>
+                                <appointment subject="[N-Omar] Late shift" start="2026-11-22T22:00:00Z" end="2026-11-23T01:00:00Z"/>
+                                <appointment subject="[Team] {Pia}" start="2026-11-25T09:00:00Z" end="2026-11-25T10:00:00Z"><name>Pia</name></appointment>
+                            </folder>
+                        </folder></folder></publicFolders></store>.ToString)
+    End Function
+
+    ''' <summary>
     ''' Shows the main form on the store; a new store and a first run unless told otherwise.
     ''' </summary>
     Public Function StartForm(Optional ByVal sStore As String = "", Optional ByVal bFirstRun As Boolean = True) As RaldaBex.frmMain
