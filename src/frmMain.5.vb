@@ -135,8 +135,8 @@ Partial Public Class frmMain
             iEnd = InStr(sSubject, "{") 'Bracket between names and subject
             If iStart > 0 And iEnd > 0 Then
                 ' Keeps the text between "] " and " {". For "[AB] Trip {x}", "]" is at 4 and "{"
-                ' at 11, giving Mid(s, 6, 4) = "Trip".
-                sSubject = Mid(sSubject, iStart + 2, iEnd - iStart - 3)
+                ' at 11, giving Mid(s, 6, 4) = "Trip". With no text between them it gives "".
+                sSubject = Mid(sSubject, iStart + 2, Math.Max(0, iEnd - iStart - 3))
             Else
                 sSubject = ""
             End If
@@ -144,7 +144,7 @@ Partial Public Class frmMain
             iStart = InStr(sSubject, "[")
             iEnd = InStr(sSubject, "]")
             If iStart > 0 And iEnd > 0 Then
-                asItems(0) = Mid(sSubject, iStart + 1, iEnd - iStart - 1)
+                asItems(0) = Mid(sSubject, iStart + 1, Math.Max(0, iEnd - iStart - 1))
                 ' Drops the first nudTrimName characters of the bracketed name. "[XYAnna]" with
                 ' trim 2 gives "Anna"; a trim at or beyond the name length gives "".
                 asItems(0) = Mid(asItems(0), CInt(nudTrimName.Value) + 1)
@@ -193,10 +193,10 @@ Partial Public Class frmMain
         ' Stays -1 when no day of the appointment falls inside the period.
         Dim n As Integer = -1
         For i = 0 To iNames - 1
-            dCurrent = dtStart
+            dCurrent = dtStart.Date
             Do
-                ' Each day of a multi-day appointment gets its own row, but only days between the
-                ' period bounds are kept.
+                ' Each day of a multi-day appointment gets its own row, counted from the midnight
+                ' of its first day, but only days between the period bounds are kept.
                 If dCurrent >= dtPeriodStart And dCurrent <= dtPeriodEnd Then
                     'Add one bAppointment item for each name
                     sbItem = New System.Text.StringBuilder

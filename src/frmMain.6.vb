@@ -8,7 +8,12 @@ Partial Public Class frmMain
     Private Function ExportStandardAppointmentsToExcel() As Boolean
         Dim i As Integer
         Dim j As Integer
-        xlApplication = CreateObject("Excel.Application")
+        ' CreateObject throws when Excel is missing or can't start, which counts as Nothing.
+        Try
+            xlApplication = CreateObject("Excel.Application")
+        Catch ex As Exception
+            xlApplication = Nothing
+        End Try
         If xlApplication Is Nothing Then
             MsgBox(rm.GetString("Failed to start Excel."), MsgBoxStyle.Critical, Application.ProductName & " " & Application.ProductVersion & " " & Application.ProductVersion)
             Return False
@@ -110,10 +115,10 @@ Partial Public Class frmMain
         xlWorksheet.Range("A2:" & Chr(65 + iCol - 1) & "2").Merge()
         xlWorksheet.Columns("A:" & Chr(65 + iCol - 1)).AutoFit()
 
-        Dim iItems As Integer = clbSortKeys.CheckedItems.Count
+        ' Range.Sort takes at most three keys, so only the first three checked keys are used.
+        Dim iItems As Integer = Math.Min(clbSortKeys.CheckedItems.Count, 3)
         If iItems > 0 Then
-            ' Range.Sort takes at most three keys, passed as its 1st, 3rd and 6th arguments (Key1,
-            ' Key2, Key3).
+            ' The keys are passed as its 1st, 3rd and 6th arguments (Key1, Key2, Key3).
             Dim oSelect(3) As Object
             ' Sorting starts at row 5, so the title, period and header rows keep their place.
             Dim oColumn As Object = xlWorksheet.Range("A5", Chr(65 + iCol - 1) & (CInt("5") + alAppointments.Count - 1))
@@ -148,13 +153,15 @@ Partial Public Class frmMain
 
         tempFileName = sTempFileNameWithoutExtension & ".xls"
         If File.Exists(tempFileName) Then File.Delete(tempFileName)
-        ' Excel 12.0 saves as format 56, and other versions save as format 43.
-        Select Case xlApplication.Version.ToString
-            Case "12.0"
+        ' Excel 12.0 and later save as format 56, and earlier versions save as format 43.
+        Select Case Val(xlApplication.Version.ToString)
+            Case Is >= 12
                 xlWorksheet.SaveAs(tempFileName, 56)
             Case Else
                 xlWorksheet.SaveAs(tempFileName, 43)
         End Select
+        ' The empty file made by GetTempFileName is no longer needed.
+        File.Delete(sTempFileNameWithoutExtension & ".tmp")
 
         RCO(xlWorksheet)
         RCO(xlWorkbook)

@@ -10,7 +10,12 @@ Partial Public Class frmMain
     Private Function ExportOutOfOfficeAppointmentsToExcel() As Boolean
 
         '*** START AUTOMATE WITH EXCEL ***
-        xlApplication = CreateObject("Excel.Application") ' Set up Excel if installed
+        ' CreateObject throws when Excel is missing or can't start, which counts as Nothing.
+        Try
+            xlApplication = CreateObject("Excel.Application") ' Set up Excel if installed
+        Catch ex As Exception
+            xlApplication = Nothing
+        End Try
         If xlApplication Is Nothing Then
             MsgBox(rm.GetString("Failed to start Excel."), MsgBoxStyle.Critical, Application.ProductName & " " & Application.ProductVersion)
             Return False
@@ -249,17 +254,19 @@ Partial Public Class frmMain
         ' If file exists, delete it
         If File.Exists(sOutFile) = True Then System.IO.File.Delete(sOutFile)
 
-        ' The SaveAs file format depends on the reported Excel version string.
-        Select Case xlApplication.Version.ToString
-            Case "12.0" ' Office 2007
+        ' The SaveAs file format depends on the reported Excel version.
+        Select Case Val(xlApplication.Version.ToString)
+            Case Is >= 12 ' Office 2007 and later
                 '*** START AUTOMATE WITH EXCEL ***
                 xlWorksheet.SaveAs(sOutFile, 56) ' xlExcel8
                 '*** END AUTOMATE WITH EXCEL ***
-            Case Else ' Other versions
+            Case Else ' Earlier versions
                 '*** START AUTOMATE WITH EXCEL ***
                 xlWorksheet.SaveAs(sOutFile, 43) ' xlExcel9795
                 '*** END AUTOMATE WITH EXCEL ***
         End Select
+        ' The empty file made by GetTempFileName is no longer needed.
+        File.Delete(sTempFileNameWithoutExtension & ".tmp")
 
 
         ' RCO is applied child-first. Quit is called before the application's own RCO call.

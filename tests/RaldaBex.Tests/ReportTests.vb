@@ -49,6 +49,17 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub WithMoreThanThreeSortKeysTheFirstThreeSortTheReport()
+        Dim frm As RaldaBex.frmMain = StartOnSampleWeek("Sales")
+        For i As Integer = 0 To frm.clbSortKeys.Items.Count - 1
+            frm.clbSortKeys.SetItemChecked(i, True)
+        Next
+        Dim saRows() As String = OpenedReport(frm).Skip(4).Select(Function(r) r(0) & " " & r(1) & " " & r(2)).ToArray
+        Assert.Equal(saRows.OrderBy(Function(s) s, StringComparer.Ordinal), saRows)
+        frm.Close()
+    End Sub
+
+    <Fact>
     Public Sub TheOutOfOfficeReportFillsTheHourGridWithinTheWorkingHours()
         Dim frm As RaldaBex.frmMain = StartOnSampleWeek("Sales", "Support")
         frm.rbOutOfOfficeReport.Checked = True
@@ -63,6 +74,35 @@ Public Class ReportTests
         Assert.Equal({"Bob", "< Brussels Expo >"}, lRows(9))
         Assert.Contains(lRows, Function(r) r.SequenceEqual({"Carl", "", "", "", "", "", "", "", "Airport >"}))
         Assert.Contains(lRows, Function(r) r(0) = "Ida")
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnEntryOverMidnightGivesARowForEachDayItCoversAndNamesNeedNoSubject()
+        Dim frm As RaldaBex.frmMain = StartForm(NightStore)
+        PickRoot(frm, "GroupCalendar")
+        frm.clbCalendars.SetItemChecked(1, True)
+        frm.rbCustom.Checked = True
+        frm.dtpFrom.Value = #11/23/2026#
+        frm.dtpTo.Value = #11/29/2026#
+        Assert.Equal({"11/23/2026,22:00,01:00,Late shift,,,Busy,N-Omar", "11/23/2026,22:00,02:00,Night shift,,,Busy,N-Nina", "11/24/2026,22:00,02:00,Night shift,,,Busy,N-Nina", "11/25/2026,09:00,10:00,,,,Busy,Pia"}, OpenedReport(frm).Skip(4).Select(Function(r) String.Join(",", r)))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub WithoutExcelEitherStyleSaysExcelFailedAndOpensNothing()
+        Dim frm As RaldaBex.frmMain = StartOnSampleWeek("Sales")
+        Dim sExcel As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Excel.dll")
+        File.Move(sExcel, sExcel & ".missing")
+        Try
+            frm.btnView.PerformClick()
+            frm.rbOutOfOfficeReport.Checked = True
+            frm.btnView.PerformClick()
+        Finally
+            File.Move(sExcel & ".missing", sExcel)
+        End Try
+        Assert.Equal(Enumerable.Repeat("Failed to start Excel.", 2), Messages)
+        Assert.Empty(OpenedFiles)
         frm.Close()
     End Sub
 
