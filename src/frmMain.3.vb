@@ -40,6 +40,7 @@ Partial Public Class frmMain
         If rdoRootFolder.DefaultMessageClass <> "IPM.Appointment" Then
             MsgBox(rm.GetString("This is not a calendar folder.") & vbCrLf & _
                rm.GetString("Please select the GroupCalendar root folder."), MsgBoxStyle.Exclamation, Application.ProductName & " " & Application.ProductVersion)
+            RCO(rdoRootFolder)
             rdoRootFolder = rdoOldRoot
             Exit Sub
         End If
@@ -48,6 +49,7 @@ Partial Public Class frmMain
         If rdoRootFolder.Folders.Count = 0 Then
             MsgBox(rm.GetString("This folder does not contain any subfolder.") & vbCrLf & _
                rm.GetString("Please select the GroupCalendar root folder."), MsgBoxStyle.Exclamation, Application.ProductName & " " & Application.ProductVersion)
+            RCO(rdoRootFolder)
             rdoRootFolder = rdoOldRoot
             Exit Sub
         End If
@@ -65,6 +67,7 @@ Partial Public Class frmMain
         ' Only the direct subfolders are listed, and only by name.
         For Each rdoCalendar In rdoRootFolder.Folders
             clbCalendars.Items.Add(rdoCalendar.Name)
+            RCO(rdoCalendar)
         Next
         sCurrentCalendar = ""
         GetIDsfromNames()

@@ -124,7 +124,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Const PR_END As Integer = &H610040
 
-    Private Const PR_ENTRYID As Integer = &HFFF001E
+    Private Const PR_ENTRYID As Integer = &HFFF0102
 
     ''' <summary>
     ''' The low word &amp;H102 is 258, PT_BINARY, so this property comes back as bytes rather
