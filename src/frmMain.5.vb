@@ -204,16 +204,17 @@ Partial Public Class frmMain
                     sDate = FormatDateTime(dCurrent, DateFormat.ShortDate)
 
                     ' The out-of-office layout is fixed (name, date, start, end, location) and
-                    ' ignores the checked columns.
+                    ' ignores the checked columns. Its times are the day's own: a day after the
+                    ' first starts at 00:00 and a day before the last ends at 23:59.
                     If bOutOfOfficeOnly = True Then
                         'Summarize only holiday and vacation dates
                         sbItem.Append(asItems(i))
                         sbItem.Append("¤")
                         sbItem.Append(sDate)
                         sbItem.Append("¤")
-                        sbItem.Append(sTimeStart)
+                        sbItem.Append(IIf(dCurrent > dtStart, "00:00", sTimeStart))
                         sbItem.Append("¤")
-                        sbItem.Append(sTimeEnd)
+                        sbItem.Append(IIf(dCurrent < dtEnd.Date, "23:59", sTimeEnd))
                         sbItem.Append("¤")
                         sbItem.Append(sLocation)
                     Else

@@ -77,15 +77,31 @@ Public Class ReportTests
         frm.Close()
     End Sub
 
-    <Fact>
-    Public Sub AnEntryOverMidnightGivesARowForEachDayItCoversAndNamesNeedNoSubject()
+    Private Function StartOnNightCalendar(ByVal dtFrom As Date, ByVal dtTo As Date) As RaldaBex.frmMain
         Dim frm As RaldaBex.frmMain = StartForm(NightStore)
         PickRoot(frm, "GroupCalendar")
         frm.clbCalendars.SetItemChecked(1, True)
         frm.rbCustom.Checked = True
-        frm.dtpFrom.Value = #11/23/2026#
-        frm.dtpTo.Value = #11/29/2026#
+        frm.dtpFrom.Value = dtFrom
+        frm.dtpTo.Value = dtTo
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub AnEntryOverMidnightGivesARowForEachDayItCoversAndNamesNeedNoSubject()
+        Dim frm As RaldaBex.frmMain = StartOnNightCalendar(#11/23/2026#, #11/29/2026#)
         Assert.Equal({"11/23/2026,22:00,01:00,Late shift,,,Busy,N-Omar", "11/23/2026,22:00,02:00,Night shift,,,Busy,N-Nina", "11/24/2026,22:00,02:00,Night shift,,,Busy,N-Nina", "11/25/2026,09:00,10:00,,,,Busy,Pia"}, OpenedReport(frm).Skip(4).Select(Function(r) String.Join(",", r)))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnOutOfOfficeEntryOverMidnightTakesEachDaysOwnHours()
+        Dim frm As RaldaBex.frmMain = StartOnNightCalendar(#11/30/2026#, #12/6/2026#)
+        frm.rbOutOfOfficeReport.Checked = True
+        Dim lRows As List(Of String()) = OpenedReport(frm)
+        Assert.Equal({"Tuesday, 01 December 2026"}, lRows(3))
+        Assert.Equal({"N-Olga", "< Red-eye", "", "", "", "", "", "", ""}, lRows(5))
+        Assert.Equal(6, lRows.Count)
         frm.Close()
     End Sub
 

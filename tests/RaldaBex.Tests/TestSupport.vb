@@ -54,6 +54,8 @@ Public Module TestSupport
                                 <appointment subject="[N-Nina] Night shift" start="2026-11-23T22:00:00Z" end="2026-11-24T02:00:00Z"/>
                                 <appointment subject="[N-Omar] Late shift" start="2026-11-22T22:00:00Z" end="2026-11-23T01:00:00Z"/>
                                 <appointment subject="[Team] {Pia}" start="2026-11-25T09:00:00Z" end="2026-11-25T10:00:00Z"><name>Pia</name></appointment>
+                                <appointment subject="[N-Olga] Night flight" start="2026-11-30T22:00:00Z" end="2026-12-01T10:00:00Z" busy="3" location="Red-eye"/>
+                                <appointment subject="[N-Olga] Night watch" start="2026-12-01T22:00:00Z" end="2026-12-02T02:00:00Z" busy="3" location="Gate"/>
                             </folder>
                         </folder></folder></publicFolders></store>.ToString)
     End Function
