@@ -46,9 +46,11 @@ Partial Public Class frmMain
         End If
         ' Each subfolder of the root becomes one entry in clbCalendars, so a root without
         ' subfolders would give an empty list.
-        If rdoRootFolder.Folders.Count = 0 Then
+        Dim rdoCalendars As RDOFolders = rdoRootFolder.Folders
+        If rdoCalendars.Count = 0 Then
             MsgBox(rm.GetString("This folder does not contain any subfolder.") & vbCrLf & _
                rm.GetString("Please select the GroupCalendar root folder."), MsgBoxStyle.Exclamation, Application.ProductName & " " & Application.ProductVersion)
+            RCO(rdoCalendars)
             RCO(rdoRootFolder)
             rdoRootFolder = rdoOldRoot
             Exit Sub
@@ -65,10 +67,11 @@ Partial Public Class frmMain
         clbCalendars.Items.Clear()
         Dim rdoCalendar As RDOFolder
         ' Only the direct subfolders are listed, and only by name.
-        For Each rdoCalendar In rdoRootFolder.Folders
+        For Each rdoCalendar In rdoCalendars
             clbCalendars.Items.Add(rdoCalendar.Name)
             RCO(rdoCalendar)
         Next
+        RCO(rdoCalendars)
         sCurrentCalendar = ""
         GetIDsfromNames()
         RCO(rdoOldRoot)
