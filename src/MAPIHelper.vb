@@ -318,12 +318,12 @@ Module MAPIHelper
         ' frequency is not recognised or no occurrence lands in the period.
         riRecurrenceInfo.oAppointment = oAppointment
         'Parse AppointmentRecurrencePatternStruct structure
-        Dim u_recurrence_pattern(oAppointment(1).Length - 1) As Byte
-        Array.Copy(oAppointment(1), u_recurrence_pattern, oAppointment(1).Length)
+        Dim u_recurrence_pattern(oAppointment(RDO_APPOINTMENTRECUR).Length - 1) As Byte
+        Array.Copy(oAppointment(RDO_APPOINTMENTRECUR), u_recurrence_pattern, oAppointment(RDO_APPOINTMENTRECUR).Length)
         riRecurrenceInfo.arpPattern = BinToAppointmentRecurrencePatternStruct(u_recurrence_pattern)
         'Parse TimeZoneStruct structure
-        Dim u_timezone_data(oAppointment(2).Length - 1) As Byte
-        Array.Copy(oAppointment(2), u_timezone_data, oAppointment(2).Length)
+        Dim u_timezone_data(oAppointment(RDO_TIMEZONESTRUCT).Length - 1) As Byte
+        Array.Copy(oAppointment(RDO_TIMEZONESTRUCT), u_timezone_data, oAppointment(RDO_TIMEZONESTRUCT).Length)
         riRecurrenceInfo.tzTimeZone = BinToTimeZoneStruct(u_timezone_data)
         'Set standard-daylight saving dates and biases
         SetDaylightSavingInfo(riRecurrenceInfo, dt16010101.AddMinutes(riRecurrenceInfo.arpPattern.RecurrencePattern.StartDate))
@@ -338,7 +338,7 @@ Module MAPIHelper
         ' 1440 * D + 1439.
         riRecurrenceInfo.uPatternEndDate = riRecurrenceInfo.arpPattern.RecurrencePattern.EndDate
         'The recurrence pattern is active throughout the day specified in the pattern, meaning an end date at midnight covers the whole day
-        If riRecurrenceInfo.uPatternEndDate Mod 1440 = 0 Then riRecurrenceInfo.uPatternEndDate += 1439
+        If riRecurrenceInfo.uPatternEndDate Mod _TodayMinutes = 0 Then riRecurrenceInfo.uPatternEndDate += 1439
         'Range Of Recurrence -------------------------------------
         If riRecurrenceInfo.uPeriodStartDate < riRecurrenceInfo.uPatternStartDate Then riRecurrenceInfo.uPeriodStartDate = riRecurrenceInfo.uPatternStartDate
         ' nOcurrences stays 0 for an EndType not listed here, so every expansion loop runs zero
@@ -369,11 +369,11 @@ Module MAPIHelper
         riRecurrenceInfo.aExceptionalRecurrences = Nothing
         GetExceptionalRecurrences(riRecurrenceInfo.arpPattern, riRecurrenceInfo.aExceptionalRecurrences)
         'StartDate & EndDate
-        riRecurrenceInfo.uAppointmentStartDate = CInt(DateDiff(DateInterval.Minute, dt16010101, CDate(oAppointment(7))))
+        riRecurrenceInfo.uAppointmentStartDate = CInt(DateDiff(DateInterval.Minute, dt16010101, CDate(oAppointment(RDO_START))))
         ' A midnight end time is stretched to 23:59 below, in the same way as the pattern end.
-        riRecurrenceInfo.uAppointmentEndDate = CInt(DateDiff(DateInterval.Minute, dt16010101, CDate(oAppointment(5))))
+        riRecurrenceInfo.uAppointmentEndDate = CInt(DateDiff(DateInterval.Minute, dt16010101, CDate(oAppointment(RDO_END))))
         'The appointment is active throughout the day, meaning 00:00 to 23:59
-        If riRecurrenceInfo.uAppointmentEndDate Mod 1440 = 0 Then riRecurrenceInfo.uAppointmentEndDate += 1439
+        If riRecurrenceInfo.uAppointmentEndDate Mod _TodayMinutes = 0 Then riRecurrenceInfo.uAppointmentEndDate += 1439
 
         ' Yearly shares the monthly path, where Period is used as a month count.
         Select Case riRecurrenceInfo.arpPattern.RecurrencePattern.RecurFrequency
@@ -904,8 +904,8 @@ Module MAPIHelper
                         nRearrangements = riRecurrenceInfo.tzTimeZone.lDaylightBias - riRecurrenceInfo.tzTimeZone.lStandardBias
                     End If
                 End If
-                aRows(n).SetValue(u_SD_IN_LOCAL_TIME.AddMinutes(nRearrangements), 7) 'RDO_START 
-                aRows(n).SetValue(dt16010101.AddMinutes(riRecurrenceInfo.uAppointmentEndDate).AddMinutes(nRearrangements), 5) 'RDO_END            
+                aRows(n).SetValue(u_SD_IN_LOCAL_TIME.AddMinutes(nRearrangements), RDO_START)
+                aRows(n).SetValue(dt16010101.AddMinutes(riRecurrenceInfo.uAppointmentEndDate).AddMinutes(nRearrangements), RDO_END)
             Else 'Exceptional appointment (arpPattern.ExceptionInfo exists for uRecurrenceDate)
                 Dim i, nException As Integer
                 ' aExceptionalRecurrences(i) matches ExceptionInfo(i). If no entry equals
@@ -917,14 +917,14 @@ Module MAPIHelper
                     End If
                 Next
                 With riRecurrenceInfo.arpPattern.ExceptionInfo(nException)
-                    If .OverrideFlags And ARO_SUBJECT Then aRows(n).SetValue(.Subject, 8)
-                    If .OverrideFlags And ARO_LOCATION Then aRows(n).SetValue(.Location, 6) 'RDO_LOCATION
-                    If .OverrideFlags And ARO_EXCEPTIONAL_BODY Then aRows(n).SetValue("<>  ", 3) 'RDO_BODY
+                    If .OverrideFlags And ARO_SUBJECT Then aRows(n).SetValue(.Subject, RDO_SUBJECT)
+                    If .OverrideFlags And ARO_LOCATION Then aRows(n).SetValue(.Location, RDO_LOCATION)
+                    If .OverrideFlags And ARO_EXCEPTIONAL_BODY Then aRows(n).SetValue("<>  ", RDO_BODY)
                     ' Exception times are read as local minutes since 1601 and converted with
                     ' HrLocalToGMT. rdoMAPIUtils must be assigned before any modified occurrence
                     ' is reached.
-                    aRows(n).SetValue(rdoMAPIUtils.HrLocalToGMT(dt16010101.AddMinutes(.StartDateTime)), 7) 'RDO_START
-                    aRows(n).SetValue(rdoMAPIUtils.HrLocalToGMT(dt16010101.AddMinutes(.EndDateTime)), 5) 'RDO_END
+                    aRows(n).SetValue(rdoMAPIUtils.HrLocalToGMT(dt16010101.AddMinutes(.StartDateTime)), RDO_START)
+                    aRows(n).SetValue(rdoMAPIUtils.HrLocalToGMT(dt16010101.AddMinutes(.EndDateTime)), RDO_END)
                 End With
             End If
         End If

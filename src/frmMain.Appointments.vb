@@ -49,10 +49,10 @@ Partial Public Class frmMain
         Dim sDate As String
 
         ' Row columns are read by position (0 all-day flag, 3 body, 4 busy status, 5 end, 6
-        ' location, 7 start, 8 subject, PT_ERROR onward names), so sAppointmentColumns must list
+        ' location, 7 start, 8 subject, 10 onward names), so sAppointmentColumns must list
         ' them in this order.
-        dtStart = MAPIHelper.rdoMAPIUtils.HrGMTToLocal(oAppointment(7))
-        dtEnd = MAPIHelper.rdoMAPIUtils.HrGMTToLocal(oAppointment(5))
+        dtStart = MAPIHelper.rdoMAPIUtils.HrGMTToLocal(oAppointment(RDO_START))
+        dtEnd = MAPIHelper.rdoMAPIUtils.HrGMTToLocal(oAppointment(RDO_END))
         sTimeStart = FormatDateTime(dtStart, DateFormat.ShortTime)
         sTimeEnd = FormatDateTime(dtEnd, DateFormat.ShortTime)
         
@@ -64,7 +64,7 @@ Partial Public Class frmMain
             sTimeEnd = "23:59"
         End If
 
-        lAllDayEvent = CLng(oAppointment(0))
+        lAllDayEvent = CLng(oAppointment(RDO_ALLDAYEVENT))
         ' A column value of -2147221233 is treated throughout as "no value", here as not all-day.
         If lAllDayEvent = -2147221233 Then
             bAllDayEvent = False
@@ -82,22 +82,22 @@ Partial Public Class frmMain
             sTimeEnd = "23:59"
         End If
        
-        sSubject = oAppointment(8)
+        sSubject = oAppointment(RDO_SUBJECT)
         
         If sSubject = "-2147221233" Then
             sSubject = ""
         End If
-        sLocation = oAppointment(6)
+        sLocation = oAppointment(RDO_LOCATION)
         If sLocation = "-2147221233" Then
             sLocation = ""
         End If
-        sBody = oAppointment(3)
+        sBody = oAppointment(RDO_BODY)
 
         If sBody = "-2147221233" Then
             sBody = ""
         End If
 
-        Select Case CInt(oAppointment(4))
+        Select Case CInt(oAppointment(RDO_BUSYSTATUS))
             Case 0
                 sBusyStatus = rm.GetString("Free")
             Case 1
@@ -118,11 +118,11 @@ Partial Public Class frmMain
 
         iNames = 0
         If bHasName = True Then 'Did user add name?
-            ' Names are read from consecutive columns starting at PT_ERROR. Reading stops at the
-            ' first missing value or after 250 names, so iNames may stay 0 and the braced entry
-            ' then yields no rows.
+            ' Names are read from consecutive columns starting at RDO_BLA_ATNAME. Reading stops at
+            ' the first missing value or after 250 names, so iNames may stay 0 and the braced
+            ' entry then yields no rows.
             For i = 0 To 249 'Max 250 custom names in one appointment
-                sNextName = oAppointment(PT_ERROR + i)
+                sNextName = oAppointment(RDO_BLA_ATNAME + i)
                 If sNextName = "-2147221233" Then 'No more custom names
                     Exit For
                 End If
@@ -423,7 +423,7 @@ Partial Public Class frmMain
                     For lRowIndex = 1 To lRowsReturned
                         vaRow = vaRows(lRowIndex - 1)
                         If Not vaRow Is Nothing Then
-                            sSubject = vaRow(8)
+                            sSubject = vaRow(RDO_SUBJECT)
                             ' Only subjects holding both "[" and "]" are exported.
                             If InStr(sSubject, "[", CompareMethod.Text) > 0 And InStr(sSubject, "]", CompareMethod.Text) > 0 Then 'Only include normal appointments - exclude meetings
                                 For Each sAppointment In BuildAppointment(vaRow, bOutOfOfficeOnly, dtPeriodStart, dtPeriodEnd)
@@ -488,7 +488,7 @@ Partial Public Class frmMain
                     For lRowIndex = 1 To lRowsReturned
                         vaRow = vaRows(lRowIndex - 1)
                         If Not vaRow Is Nothing Then
-                            sSubject = vaRow(8)
+                            sSubject = vaRow(RDO_SUBJECT)
                             If InStr(sSubject, "[", CompareMethod.Text) > 0 And InStr(sSubject, "]", CompareMethod.Text) > 0 Then 'Only include normal appointments - exclude meetings
                                 For Each sAppointment In BuildAppointment(vaRow, bOutOfOfficeOnly, dtPeriodStart, dtPeriodEnd)
                                     If Not sAppointment Is Nothing Then
@@ -532,7 +532,7 @@ Partial Public Class frmMain
                     For iRow = 1 To vaItem.Length
                         vaEvent = vaItem(iRow - 1)
                         If Not vaEvent Is Nothing Then
-                            sSubject = vaEvent(8)
+                            sSubject = vaEvent(RDO_SUBJECT)
 
                             If InStr(sSubject, "[", CompareMethod.Text) > 0 And InStr(sSubject, "]", CompareMethod.Text) > 0 Then 'Only include normal appointments - exclude meetings
                                 ' An error in one series is shown to the user and the remaining
@@ -549,7 +549,7 @@ Partial Public Class frmMain
                                                     ' The busy-status condition is checked per
                                                     ' occurrence because this pass filters only on the
                                                     ' recurrence flag.
-                                                    If (bOutOfOfficeOnly And CInt(sTemp(4)) = 3) Or bOutOfOfficeOnly = False Then
+                                                    If (bOutOfOfficeOnly And CInt(sTemp(RDO_BUSYSTATUS)) = 3) Or bOutOfOfficeOnly = False Then
                                                         For Each sAppointment In BuildAppointment(sTemp, bOutOfOfficeOnly, dtPeriodStart, dtPeriodEnd)
                                                             If Not sAppointment Is Nothing Then
                                                                 alAppointments.Add(sAppointment)

@@ -214,14 +214,13 @@ Partial Public Class frmMain
                 End If
             Next
 
-            ' The low word of a MAPI property tag carries its type, so ORing a PT_ value (or 3
-            ' where no constant is declared) into the resolved ID gives the tag used to read the
-            ' field.
+            ' The low word of a MAPI property tag carries its type, so ORing a PT_ value into the
+            ' resolved ID gives the tag used to read the field.
             RDO_ALL_DAY_EVENT = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33301) Or PT_BOOLEAN
             PR_APPOINTMENT_RECUR = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33302) Or PT_BINARY
-            PR_COLOR = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33300) Or 3
-            PR_BUSY_STATUS = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33285) Or 3
-            PR_DURATION = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33299) Or 3
+            PR_COLOR = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33300) Or PT_LONG
+            PR_BUSY_STATUS = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33285) Or PT_LONG
+            PR_DURATION = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33299) Or PT_LONG
             PR_LOCATION = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33288) Or PT_STRING8
             PR_RECURRENCE_SET = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33315) Or PT_BOOLEAN
 
