@@ -864,10 +864,8 @@ Module MAPIHelper
                 '
                 Dim i_AtStandardTime, e_AtStandardTime As Boolean ' Start and end at standard time
                 Dim u_SD_IN_LOCAL_TIME As Date
-                Dim u_ED_IN_LOCAL_TIME As Date
-                ' Get i_StartDate and e_EndDate
+                ' Get i_StartDate
                 u_SD_IN_LOCAL_TIME = dt16010101.AddMinutes(riRecurrenceInfo.uAppointmentStartDate)
-                u_ED_IN_LOCAL_TIME = dt16010101.AddMinutes(riRecurrenceInfo.uRecurrenceDate)
                 'Obtain time zone corresponding to this date
                 If u_SD_IN_LOCAL_TIME.Year <> riRecurrenceInfo.nCurrentYear Then SetDaylightSavingInfo(riRecurrenceInfo, u_SD_IN_LOCAL_TIME)
                 ' When the standard transition comes first in the year, standard time is the span
@@ -989,7 +987,7 @@ Module MAPIHelper
         Dim aRows() As Array = Nothing
         ' Example: Period 2 gives 10080 extra minutes at each wrap, so every other week. Period 1
         ' gives 0.
-        Dim DP As Integer = CInt((riRecurrenceInfo.arpPattern.RecurrencePattern.Period - 1) * _DaysOfWeek * _TodayMinutes)
+        Dim DP As Integer = (riRecurrenceInfo.arpPattern.RecurrencePattern.Period - 1) * _DaysOfWeek * _TodayMinutes
         Dim lpDayOfWeek_Selected(0 To _DaysOfWeek - 1) As Boolean
         With riRecurrenceInfo
             ' Bit i of the weekly mask corresponds to DayOfWeek value i.
@@ -1069,7 +1067,7 @@ Module MAPIHelper
                     lpDayOfWeek_Selected(4) = (riRecurrenceInfo.arpPattern.RecurrencePattern.PatternTypeSpecific.MonthNthRecurrencePattern.DayOfWeek And WeekRecurrencePattern.Thursday) <> 0
                     lpDayOfWeek_Selected(5) = (riRecurrenceInfo.arpPattern.RecurrencePattern.PatternTypeSpecific.MonthNthRecurrencePattern.DayOfWeek And WeekRecurrencePattern.Friday) <> 0
                     lpDayOfWeek_Selected(6) = (riRecurrenceInfo.arpPattern.RecurrencePattern.PatternTypeSpecific.MonthNthRecurrencePattern.DayOfWeek And WeekRecurrencePattern.Saturday) <> 0
-                    Nth_Day = CInt(riRecurrenceInfo.arpPattern.RecurrencePattern.PatternTypeSpecific.MonthNthRecurrencePattern.N) - 1
+                    Nth_Day = riRecurrenceInfo.arpPattern.RecurrencePattern.PatternTypeSpecific.MonthNthRecurrencePattern.N - 1
                     Dim N_DP As Integer
                     ' With all seven days selected, N counts days instead of weeks, so the Nth day
                     ' of the month is reached.

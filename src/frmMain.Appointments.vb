@@ -278,11 +278,7 @@ Partial Public Class frmMain
         Dim oRestrictionNot2 As Redemption.RestrictionNot
         Dim oRestrictionExists As RestrictionExist
         Dim oRestrictionProperty As RestrictionProperty
-        Dim oRestrictionProperty1 As RestrictionProperty
         Dim oRestrictionProperty2 As RestrictionProperty
-        Dim oRestrictionProperty3 As RestrictionProperty
-        Dim oRestrictionProperty4 As RestrictionProperty
-        Dim oRestrictionProperty5 As RestrictionProperty
         Dim oRestrictionProperty6 As RestrictionProperty
         Dim oFolderEntries As MAPITable
         Dim dtPeriodStart As Date
@@ -296,7 +292,6 @@ Partial Public Class frmMain
         Dim lRowsReturned As Long
         Dim vaEvent As Array
         Dim sSubject As String
-        Dim sCalendar As String
         Dim vaItem As System.Array
         Dim sSeries() As System.Array
         Dim sAppointment As String
@@ -316,7 +311,6 @@ Partial Public Class frmMain
         oRestrictionExists = Nothing
 
         oRestrictionProperty = Nothing
-        oRestrictionProperty1 = Nothing
         oRestrictionProperty2 = Nothing
 
         oFolderEntries = New MAPITable
@@ -417,7 +411,7 @@ Partial Public Class frmMain
             Do
                 vaRows = oFolderEntries.GetRows(RDO_MAX_ROWS)
 
-                If Not CType(vaRows, Object) Is Nothing Then
+                If Not vaRows Is Nothing Then
                     lRowsReturned = vaRows.Length
 
                     For lRowIndex = 1 To lRowsReturned
@@ -482,7 +476,7 @@ Partial Public Class frmMain
             Do
                 vaRows = oFolderEntries.GetRows(RDO_MAX_ROWS)
 
-                If Not CType(vaRows, Object) Is Nothing Then
+                If Not vaRows Is Nothing Then
                     lRowsReturned = vaRows.Length
 
                     For lRowIndex = 1 To lRowsReturned
@@ -509,8 +503,6 @@ Partial Public Class frmMain
             oFolderEntries.Item = rdoRootFolder.Folders.Item(sCurrentCalendar).Items
             oFilter = oFolderEntries.Filter
 
-            sCalendar = rdoRootFolder.Folders.Item(sCurrentCalendar).StoreID
-
             oFilter.Clear()
 
             oRestrictionProperty6 = oFilter.SetKind(RestrictionKind.RES_PROPERTY)
@@ -526,7 +518,7 @@ Partial Public Class frmMain
 
             Do
                 vaItem = oFolderEntries.GetRows(RDO_MAX_ROWS)
-                If Not CType(vaItem, Object) Is Nothing Then
+                If Not vaItem Is Nothing Then
                     iItem = vaItem.Length
 
                     For iRow = 1 To vaItem.Length
@@ -584,11 +576,7 @@ Partial Public Class frmMain
         End If
 
         RCO(oRestrictionProperty)
-        RCO(oRestrictionProperty1)
         RCO(oRestrictionProperty2)
-        RCO(oRestrictionProperty3)
-        RCO(oRestrictionProperty4)
-        RCO(oRestrictionProperty5)
         RCO(oRestrictionProperty6)
         RCO(oRestrictionExists)
         RCO(oRestrictionNot1)

@@ -227,8 +227,6 @@ Partial Public Class frmMain
             dtLoop = dtLoop.AddDays(1)
         Loop Until dtLoop > dtTo
 
-        Dim iNumRows As Integer = iExcelRow
-
         ' Cell letters come from Chr(Asc("A") + n), which only covers A to Z. The hour span must
         ' therefore stay at 25 columns or fewer.
         xlWorksheet.Range("A1:" & Chr(Asc("A") + iNumWorkingHours) & "1").Merge()

@@ -73,7 +73,7 @@ Partial Public Class frmMain
             ' columns.
             Dim saList() As String = Split(alAppointments.Item(iRows).ToString, "¤")
             For j = 0 To saList.Length - 1
-                xlWorksheet.Range(Chr(65 + j) & (CInt("5") + iRows)).Value = saList(j)
+                xlWorksheet.Range(Chr(65 + j) & (5 + iRows)).Value = saList(j)
             Next
             ' DoEvents keeps the form responsive during long cell-by-cell writes.
             Application.DoEvents()
@@ -81,7 +81,7 @@ Partial Public Class frmMain
 
         ' After the loops, iRows equals the appointment count and j equals the field count of the
         ' last appointment. With 3 appointments the table spans rows 4 to 7.
-        xlWorksheet.Range("A4:" & Chr(65 + j - 1) & (CInt("5") + iRows - 1)).Select()
+        xlWorksheet.Range("A4:" & Chr(65 + j - 1) & (5 + iRows - 1)).Select()
         With xlApplication.Selection
             ' Diagonal borders are cleared (-4142). Edges and inside lines are thin (2) with
             ' automatic colour (-4105).
@@ -121,7 +121,7 @@ Partial Public Class frmMain
             ' The keys are passed as its 1st, 3rd and 6th arguments (Key1, Key2, Key3).
             Dim oSelect(3) As Object
             ' Sorting starts at row 5, so the title, period and header rows keep their place.
-            Dim oColumn As Object = xlWorksheet.Range("A5", Chr(65 + iCol - 1) & (CInt("5") + alAppointments.Count - 1))
+            Dim oColumn As Object = xlWorksheet.Range("A5", Chr(65 + iCol - 1) & (5 + alAppointments.Count - 1))
             oColumn.Select()
             For i = 0 To iItems - 1
                 For j = 0 To clbColumns.CheckedItems.Count - 1
