@@ -338,7 +338,7 @@ Module MAPIHelper
         ' 1440 * D + 1439.
         riRecurrenceInfo.uPatternEndDate = riRecurrenceInfo.arpPattern.RecurrencePattern.EndDate
         'The recurrence pattern is active throughout the day specified in the pattern, meaning an end date at midnight covers the whole day
-        If riRecurrenceInfo.uPatternEndDate Mod _TodayMinutes = 0 Then riRecurrenceInfo.uPatternEndDate += 1439
+        If riRecurrenceInfo.uPatternEndDate Mod _MinutesOfDay = 0 Then riRecurrenceInfo.uPatternEndDate += 1439
         'Range Of Recurrence -------------------------------------
         If riRecurrenceInfo.uPeriodStartDate < riRecurrenceInfo.uPatternStartDate Then riRecurrenceInfo.uPeriodStartDate = riRecurrenceInfo.uPatternStartDate
         ' nOcurrences stays 0 for an EndType not listed here, so every expansion loop runs zero
@@ -373,7 +373,7 @@ Module MAPIHelper
         ' A midnight end time is stretched to 23:59 below, in the same way as the pattern end.
         riRecurrenceInfo.uAppointmentEndDate = CInt(DateDiff(DateInterval.Minute, dt16010101, CDate(oAppointment(RDO_END))))
         'The appointment is active throughout the day, meaning 00:00 to 23:59
-        If riRecurrenceInfo.uAppointmentEndDate Mod _TodayMinutes = 0 Then riRecurrenceInfo.uAppointmentEndDate += 1439
+        If riRecurrenceInfo.uAppointmentEndDate Mod _MinutesOfDay = 0 Then riRecurrenceInfo.uAppointmentEndDate += 1439
 
         ' Yearly shares the monthly path, where Period is used as a month count.
         Select Case riRecurrenceInfo.arpPattern.RecurrencePattern.RecurFrequency
@@ -862,7 +862,7 @@ Module MAPIHelper
                 '--------------------------------------------------------------------------------------------------------------------------
                 ' For each standard recurrence:
                 '
-                Dim i_AtStandardTime, e_AtStandardTime As Boolean ' Start and end at standard time
+                Dim i_AtStandardTime, e_AtStandardTime As Boolean ' The occurrence and the pattern start at standard time
                 Dim u_SD_IN_LOCAL_TIME As Date
                 ' Get i_StartDate
                 u_SD_IN_LOCAL_TIME = dt16010101.AddMinutes(riRecurrenceInfo.uAppointmentStartDate)
@@ -967,15 +967,15 @@ Module MAPIHelper
                         riRecurrenceInfo.nOcurrences -= 1
                     End If
                     DayOffset = (DayOffset + 1) Mod _DaysOfWeek
-                    riRecurrenceInfo.uAppointmentStartDate += _TodayMinutes
-                    riRecurrenceInfo.uAppointmentEndDate += _TodayMinutes
-                    riRecurrenceInfo.uRecurrenceDate += _TodayMinutes
+                    riRecurrenceInfo.uAppointmentStartDate += _MinutesOfDay
+                    riRecurrenceInfo.uAppointmentEndDate += _MinutesOfDay
+                    riRecurrenceInfo.uRecurrenceDate += _MinutesOfDay
                 End While
         End Select
         AppointmentRecurrencePatternDailyRecurrencesToAppointmentRows = aRows
     End Function
     Const _DaysOfWeek As Integer = 7
-    Const _TodayMinutes As Integer = 1440
+    Const _MinutesOfDay As Integer = 1440
 #End Region
 
 #Region "Weekly Recurrences"
@@ -987,7 +987,7 @@ Module MAPIHelper
         Dim aRows() As Array = Nothing
         ' Example: Period 2 gives 10080 extra minutes at each wrap, so every other week. Period 1
         ' gives 0.
-        Dim DP As Integer = (riRecurrenceInfo.arpPattern.RecurrencePattern.Period - 1) * _DaysOfWeek * _TodayMinutes
+        Dim DP As Integer = (riRecurrenceInfo.arpPattern.RecurrencePattern.Period - 1) * _DaysOfWeek * _MinutesOfDay
         Dim lpDayOfWeek_Selected(0 To _DaysOfWeek - 1) As Boolean
         With riRecurrenceInfo
             ' Bit i of the weekly mask corresponds to DayOfWeek value i.
@@ -1012,9 +1012,9 @@ Module MAPIHelper
                 riRecurrenceInfo.uAppointmentEndDate += DP
                 riRecurrenceInfo.uRecurrenceDate += DP
             End If
-            riRecurrenceInfo.uAppointmentStartDate += _TodayMinutes
-            riRecurrenceInfo.uAppointmentEndDate += _TodayMinutes
-            riRecurrenceInfo.uRecurrenceDate += _TodayMinutes
+            riRecurrenceInfo.uAppointmentStartDate += _MinutesOfDay
+            riRecurrenceInfo.uAppointmentEndDate += _MinutesOfDay
+            riRecurrenceInfo.uRecurrenceDate += _MinutesOfDay
         End While
         AppointmentRecurrencePatternWeeklyRecurrencesToAppointmentRows = aRows
     End Function
@@ -1097,9 +1097,9 @@ Module MAPIHelper
                         ' Adds N - 1 steps of N_DP days. Example: the month starts on Friday the
                         ' 1st, Tuesday is selected and N is 3. The first Tuesday is the 5th (4
                         ' days on), and 5 + 14 gives the 19th.
-                        long_diff += iDayOfMonthNth * _TodayMinutes
+                        long_diff += iDayOfMonthNth * _MinutesOfDay
                         '------------------------------------------------------------------------
-                        long_diff += Nth_Day * N_DP * _TodayMinutes
+                        long_diff += Nth_Day * N_DP * _MinutesOfDay
                         '----------------------------------------------------------------------
                         riRecurrenceInfo.uAppointmentStartDate += long_diff
                         riRecurrenceInfo.uAppointmentEndDate += long_diff
@@ -1139,7 +1139,7 @@ Module MAPIHelper
                         Next
                         ' Example: the month ends on Sunday the 31st and Friday is selected, so
                         ' the walk steps back 2 days to the 29th.
-                        long_diff -= iDayOfMonthNth * _TodayMinutes
+                        long_diff -= iDayOfMonthNth * _MinutesOfDay
 
                         riRecurrenceInfo.uAppointmentStartDate += long_diff
                         riRecurrenceInfo.uAppointmentEndDate += long_diff

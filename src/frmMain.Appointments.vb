@@ -34,9 +34,9 @@ Partial Public Class frmMain
         Dim bHasName As Boolean
         Dim iStart As Integer
         Dim iEnd As Integer
-        ' Sized to one element so the single-name branch can assign asItems(0) without a ReDim.
-        Dim asItems(0) As String
-        Dim asTemp(0) As String
+        ' Sized to one element so the single-name branch can assign asNames(0) without a ReDim.
+        Dim asNames(0) As String
+        Dim asLines(0) As String
         Dim asSplitSubject() As String
         Dim sBody As String
         Dim sBusyStatus As String
@@ -126,8 +126,8 @@ Partial Public Class frmMain
                 If sNextName = "-2147221233" Then 'No more custom names
                     Exit For
                 End If
-                ReDim Preserve asItems(i)
-                asItems(i) = sNextName
+                ReDim Preserve asNames(i)
+                asNames(i) = sNextName
 
                 iNames = i + 1
             Next i
@@ -144,12 +144,12 @@ Partial Public Class frmMain
             iStart = InStr(sSubject, "[")
             iEnd = InStr(sSubject, "]")
             If iStart > 0 And iEnd > 0 Then
-                asItems(0) = Mid(sSubject, iStart + 1, Math.Max(0, iEnd - iStart - 1))
+                asNames(0) = Mid(sSubject, iStart + 1, Math.Max(0, iEnd - iStart - 1))
                 ' Drops the first nudTrimName characters of the bracketed name. "[XYAnna]" with
                 ' trim 2 gives "Anna"; a trim at or beyond the name length gives "".
-                asItems(0) = Mid(asItems(0), CInt(nudTrimName.Value) + 1)
+                asNames(0) = Mid(asNames(0), CInt(nudTrimName.Value) + 1)
             Else
-                asItems(0) = ""
+                asNames(0) = ""
             End If
       
             iNames = 1
@@ -208,7 +208,7 @@ Partial Public Class frmMain
                     ' first starts at 00:00 and a day before the last ends at 23:59.
                     If bOutOfOfficeOnly = True Then
                         'Summarize only holiday and vacation dates
-                        sbItem.Append(asItems(i))
+                        sbItem.Append(asNames(i))
                         sbItem.Append("¤")
                         sbItem.Append(sDate)
                         sbItem.Append("¤")
@@ -237,7 +237,7 @@ Partial Public Class frmMain
                                 Case rm.GetString("BusyStatus")
                                     sbItem.Append(sBusyStatus)
                                 Case rm.GetString("Name")
-                                    sbItem.Append(asItems(i))
+                                    sbItem.Append(asNames(i))
                                 Case rm.GetString("Calendar")
                                     sbItem.Append(sCalendar)
                                 Case rm.GetString("CustomField1")
@@ -254,17 +254,17 @@ Partial Public Class frmMain
                         Next
                     End If
                     n = n + 1
-                    ReDim Preserve asTemp(n)
-                    asTemp(n) = sbItem.ToString
+                    ReDim Preserve asLines(n)
+                    asLines(n) = sbItem.ToString
                 End If
             
                 dCurrent = dCurrent.AddDays(1)
             Loop While dCurrent <= dtEnd
         Next
         If n = -1 Then
-            asTemp(0) = Nothing
+            asLines(0) = Nothing
         End If
-        Return asTemp
+        Return asLines
     End Function
 
     Private Function GetAppointments(ByVal bOutOfOfficeOnly As Boolean) As Boolean
@@ -286,16 +286,16 @@ Partial Public Class frmMain
         Dim vaRows As System.Array
         Dim iItem As Long
         Dim iRow As Integer
-        Dim iParent As Integer
+        Dim iOccurrence As Integer
         Dim vaRow As Object
         Dim lRowIndex As Long
         Dim lRowsReturned As Long
         Dim vaEvent As Array
         Dim sSubject As String
         Dim vaItem As System.Array
-        Dim sSeries() As System.Array
+        Dim aOccurrences() As System.Array
         Dim sAppointment As String
-        Dim sTemp As System.Array
+        Dim vaOccurrence As System.Array
 
         oFilter = Nothing 'set in case of crash due to outofmemory
         oRestriction = Nothing
@@ -379,13 +379,13 @@ Partial Public Class frmMain
             oRestrictionNot2 = oRestrictionOr1.Add(RestrictionKind.RES_NOT)
             oRestrictionExists = oRestrictionNot2.SetKind(RestrictionKind.RES_EXIST)
             With oRestrictionExists
-                .ulPropTag = RDO_ALL_DAY_EVENT
+                .ulPropTag = PR_ALL_DAY_EVENT
             End With
 
             oRestrictionProperty = oRestrictionOr1.Add(RestrictionKind.RES_PROPERTY)
             With oRestrictionProperty
                 .relop = Redemption.PropsRelop.RELOP_EQ
-                .ulPropTag = RDO_ALL_DAY_EVENT
+                .ulPropTag = PR_ALL_DAY_EVENT
                 .lpProp = 0
             End With
 
@@ -455,7 +455,7 @@ Partial Public Class frmMain
             oRestrictionProperty2 = oRestriction.Add(RestrictionKind.RES_PROPERTY)
             With oRestrictionProperty2
                 .relop = Redemption.PropsRelop.RELOP_EQ
-                .ulPropTag = RDO_ALL_DAY_EVENT
+                .ulPropTag = PR_ALL_DAY_EVENT
                 .lpProp = 1
             End With
 
@@ -530,19 +530,19 @@ Partial Public Class frmMain
                                 ' An error in one series is shown to the user and the remaining
                                 ' series are still processed.
                                 Try
-                                    sSeries = MAPIHelper.AppointmentRecurrencePatternToAppointmentRows(vaEvent, dtPeriodStart, dtPeriodEnd)
-                                    If Not sSeries Is Nothing Then
-                                        For iParent = 1 To sSeries.Length
+                                    aOccurrences = MAPIHelper.AppointmentRecurrencePatternToAppointmentRows(vaEvent, dtPeriodStart, dtPeriodEnd)
+                                    If Not aOccurrences Is Nothing Then
+                                        For iOccurrence = 1 To aOccurrences.Length
                                             ' An error in one occurrence is shown without skipping
                                             ' the other occurrences of the series.
                                             Try
-                                                sTemp = sSeries(iParent - 1)
-                                                If Not sTemp Is Nothing Then
+                                                vaOccurrence = aOccurrences(iOccurrence - 1)
+                                                If Not vaOccurrence Is Nothing Then
                                                     ' The busy-status condition is checked per
                                                     ' occurrence because this pass filters only on the
                                                     ' recurrence flag.
-                                                    If (bOutOfOfficeOnly And CInt(sTemp(RDO_BUSYSTATUS)) = 3) Or bOutOfOfficeOnly = False Then
-                                                        For Each sAppointment In BuildAppointment(sTemp, bOutOfOfficeOnly, dtPeriodStart, dtPeriodEnd)
+                                                    If (bOutOfOfficeOnly And CInt(vaOccurrence(RDO_BUSYSTATUS)) = 3) Or bOutOfOfficeOnly = False Then
+                                                        For Each sAppointment In BuildAppointment(vaOccurrence, bOutOfOfficeOnly, dtPeriodStart, dtPeriodEnd)
                                                             If Not sAppointment Is Nothing Then
                                                                 alAppointments.Add(sAppointment)
                                                             End If

@@ -216,7 +216,7 @@ Partial Public Class frmMain
 
             ' The low word of a MAPI property tag carries its type, so ORing a PT_ value into the
             ' resolved ID gives the tag used to read the field.
-            RDO_ALL_DAY_EVENT = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33301) Or PT_BOOLEAN
+            PR_ALL_DAY_EVENT = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33301) Or PT_BOOLEAN
             PR_APPOINTMENT_RECUR = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33302) Or PT_BINARY
             PR_COLOR = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33300) Or PT_LONG
             PR_BUSY_STATUS = rdoAppointment.GetIDsFromNames("{00062002-0000-0000-C000-000000000046}", 33285) Or PT_LONG
@@ -259,11 +259,11 @@ Partial Public Class frmMain
             sUICulture = vUICulture
         End If
 
-        Dim sTwoLetterISOLanguageName As String
+        Dim sLanguageName As String
         ' The combo lists display names, not codes, so a selection must be mapped back through
         ' htUICultures.
-        For Each sTwoLetterISOLanguageName In htUICultures.Values
-            cbLanguage.Items.Add(sTwoLetterISOLanguageName)
+        For Each sLanguageName In htUICultures.Values
+            cbLanguage.Items.Add(sLanguageName)
         Next
 
         cbLanguage.Text = htUICultures(sUICulture)

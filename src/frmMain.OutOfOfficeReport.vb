@@ -30,18 +30,18 @@ Partial Public Class frmMain
         '*** Write headers ***
 
         Dim i As Integer
-        Dim sROHtext As String = ""
+        Dim sTitle As String = ""
         If alCalendars.Count = 1 Then
-            sROHtext = rm.GetString("Out of Office report for calendar")
+            sTitle = rm.GetString("Out of Office report for calendar")
         Else
-            sROHtext = rm.GetString("Out of Office report for calendars")
+            sTitle = rm.GetString("Out of Office report for calendars")
         End If
         ' At least one calendar is required, because item 0 is read unconditionally.
-        sROHtext &= rm.GetString(":") & " " & alCalendars.Item(0).ToString
+        sTitle &= rm.GetString(":") & " " & alCalendars.Item(0).ToString
         For i = 1 To alCalendars.Count - 1
-            sROHtext &= ", " & alCalendars.Item(i).ToString
+            sTitle &= ", " & alCalendars.Item(i).ToString
         Next
-        xlWorksheet.Range("A1").Value = sROHtext
+        xlWorksheet.Range("A1").Value = sTitle
 
         xlWorksheet.Range("A2").Value = rm.GetString("Period") & rm.GetString(":") & " " & FormatDateTime(CDate(dtpFrom.Text), DateFormat.ShortDate) & "-" & FormatDateTime(CDate(dtpTo.Text), DateFormat.ShortDate) & " - " & rm.GetString("Working hours") & rm.GetString(":") & " " & FormatDateTime(CDate(nudWorkingHoursFrom.Value.ToString & ":00"), DateFormat.ShortTime) & "-" & FormatDateTime(CDate(nudWorkingHoursTo.Value.ToString & ":00"), DateFormat.ShortTime)
         xlWorksheet.Range("A3").Value = ""
@@ -77,16 +77,16 @@ Partial Public Class frmMain
                 ' Record layout, split on "¤": 0 attendee, 1 date, 2 first time, 3 last time, 4
                 ' busy status.
                 Dim sAppointment() As String = Split(alAppointments.Item(i).ToString, "¤")
-                Dim dtAppointmentStart As Date = sAppointment(1)
-                Dim dtAppointmentEnd As Date = sAppointment(2)
-                Dim dtAppointmentActualEnd As Date = sAppointment(3)
+                Dim dtAppointmentDate As Date = sAppointment(1)
+                Dim dtAppointmentStartTime As Date = sAppointment(2)
+                Dim dtAppointmentEndTime As Date = sAppointment(3)
 
                 ' An entry is shown only on the day whose date equals field 1 exactly.
-                If dtAppointmentStart = dtLoop Then
+                If dtAppointmentDate = dtLoop Then
                     ' Fields 2 and 3 are compared with working-hour times, and below their hour
                     ' part is taken as the first and last hour column. An entry is kept only if it
                     ' reaches into the working hours at one end and ends within them at the other.
-                    If (dtAppointmentEnd >= dtFromTime Or dtAppointmentActualEnd >= dtFromTime) And (dtAppointmentEnd <= dtToTime Or dtAppointmentActualEnd <= dtToTime) Then
+                    If (dtAppointmentStartTime >= dtFromTime Or dtAppointmentEndTime >= dtFromTime) And (dtAppointmentStartTime <= dtToTime Or dtAppointmentEndTime <= dtToTime) Then
                         alToday.Add(alAppointments.Item(i))
                     End If
 
@@ -142,16 +142,16 @@ Partial Public Class frmMain
                         xlWorksheet.Range("A" & iExcelRow).Value = sAttendee
                     End If
 
-                    Dim dtAppointmentStart As Date = sAppointment(1)
-                    iColumn = CInt(DateDiff(DateInterval.Day, dtLoop, dtAppointmentStart)) + 1
-                    Dim dtAppointmentEnd As Date = sAppointment(2)
-                    Dim dtAppointmentActualEnd As Date = sAppointment(3)
+                    Dim dtAppointmentDate As Date = sAppointment(1)
+                    iColumn = CInt(DateDiff(DateInterval.Day, dtLoop, dtAppointmentDate)) + 1
+                    Dim dtAppointmentStartTime As Date = sAppointment(2)
+                    Dim dtAppointmentEndTime As Date = sAppointment(3)
                     Dim sBusyStatus As String = sAppointment(4)
                     ' An empty busy status is shown as "?" so the coloured cell is never blank.
                     If sBusyStatus = "" Then sBusyStatus = "?"
 
                     ' Check if appointment starts before workingtimes
-                    If dtAppointmentEnd < dtFromTime Then
+                    If dtAppointmentStartTime < dtFromTime Then
                         ' The entry starts before working hours, so it is clipped to the first
                         ' hour column and marked "<".
                         iStartColumn = iFromHour
@@ -161,7 +161,7 @@ Partial Public Class frmMain
                     End If
 
                     ' Check if appointment ends after workingtimes
-                    If dtAppointmentActualEnd > dtToTime Then
+                    If dtAppointmentEndTime > dtToTime Then
                         ' The entry runs past working hours, so it is clipped to the last hour
                         ' column and marked ">".
                         iEndColumn = iToHour

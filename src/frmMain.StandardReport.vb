@@ -119,26 +119,26 @@ Partial Public Class frmMain
         Dim iItems As Integer = Math.Min(clbSortKeys.CheckedItems.Count, 3)
         If iItems > 0 Then
             ' The keys are passed as its 1st, 3rd and 6th arguments (Key1, Key2, Key3).
-            Dim oSelect(3) As Object
+            Dim oSortKeys(3) As Object
             ' Sorting starts at row 5, so the title, period and header rows keep their place.
-            Dim oColumn As Object = xlWorksheet.Range("A5", Chr(65 + iCol - 1) & (5 + alAppointments.Count - 1))
-            oColumn.Select()
+            Dim oDataRange As Object = xlWorksheet.Range("A5", Chr(65 + iCol - 1) & (5 + alAppointments.Count - 1))
+            oDataRange.Select()
             For i = 0 To iItems - 1
                 For j = 0 To clbColumns.CheckedItems.Count - 1
                     ' A sort key is matched to its column by its display text.
                     If clbColumns.CheckedItems(j).ToString = clbSortKeys.CheckedItems(i).ToString Then
-                        oSelect(i) = xlWorksheet.Range(Chr(65 + j) & "5")
+                        oSortKeys(i) = xlWorksheet.Range(Chr(65 + j) & "5")
                         Exit For
                     End If
                 Next
             Next
             Select Case iItems
                 Case 1
-                    oColumn.Sort(oSelect(0))
+                    oDataRange.Sort(oSortKeys(0))
                 Case 2
-                    oColumn.Sort(oSelect(0), , oSelect(1))
+                    oDataRange.Sort(oSortKeys(0), , oSortKeys(1))
                 Case 3
-                    oColumn.Sort(oSelect(0), , oSelect(1), , , oSelect(2))
+                    oDataRange.Sort(oSortKeys(0), , oSortKeys(1), , , oSortKeys(2))
             End Select
         End If
         xlWorksheet.Range("A1:A2").Select()

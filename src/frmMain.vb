@@ -103,7 +103,7 @@ Partial Public Class frmMain
     ''' Unlike the Const tags below, these are ordinary fields, so each holds 0 until it is
     ''' given a value.
     ''' </summary>
-    Private RDO_ALL_DAY_EVENT As Long
+    Private PR_ALL_DAY_EVENT As Long
     Private PR_APPOINTMENT_RECUR As Long
     Private PR_BUSY_STATUS As Long
     Private PR_COLOR As Long
